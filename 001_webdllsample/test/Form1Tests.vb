@@ -1,0 +1,18 @@
+Public Class Form1Tests
+    Private Const Header As String = "^Q50,0,3" & vbLf & "^S4" & vbLf & "^H10" & vbLf
+
+    Private Shared Function Click(form As Form1, button As String) As String
+        LabelPrinter.Clear()
+        CType(form.Controls.Find(button, True)(0), Button).PerformClick()
+        Return LabelPrinter.Printed()
+    End Function
+
+    <Fact>
+    Public Sub SendCommandPrintsTheHeaderThenEachLine()
+        Using form As New Form1()
+            form.Show()
+            form.Controls.Find("RichTextBox1", True)(0).Text = "^L" & vbLf & "E"
+            Assert.Equal(Header & "^L" & vbCrLf & "E" & vbCrLf, Click(form, "Button5"))
+        End Using
+    End Sub
+End Class
