@@ -63,6 +63,33 @@ namespace EZWeb.Tests
         }
 
         [Fact]
+        public void GetjobcountCountsTheJobsWaitingInTheQueue()
+        {
+            LabelPrinter.Run("cupsdisable", LabelPrinter.Queue);
+            try
+            {
+                Job(() => { });
+                Job(() => { });
+                Assert.True(printer.openport(LabelPrinter.Queue));
+                Assert.Equal(2, printer.getjobcount());
+            }
+            finally
+            {
+                LabelPrinter.Run("cupsenable", LabelPrinter.Queue);
+            }
+            LabelPrinter.Printed();
+            Assert.Equal(0, printer.getjobcount());
+            printer.closeport();
+        }
+
+        [Fact]
+        public void GetjobcountIsZeroForANameThatIsNoQueue()
+        {
+            printer.openport("NoSuchPrinter");
+            Assert.Equal(0, printer.getjobcount());
+        }
+
+        [Fact]
         public void OpenportRefusesAnUnknownPrinter()
         {
             Assert.False(printer.openport("NoSuchPrinter"));
