@@ -15,4 +15,14 @@ Public Class Form1Tests
             Assert.Equal(Header & "^L" & vbCrLf & "E" & vbCrLf, Click(form, "Button5"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EcTextOutPrintsTheTextBoxAsABitmap()
+        Using form As New Form1()
+            form.Show()
+            Dim printed As String = Click(form, "Button8")
+            Assert.StartsWith(Header & "^W100" & vbCrLf & "^L" & vbCrLf & "Q100,100,", printed)
+            Assert.EndsWith(vbCrLf & "E" & vbCrLf, printed)
+        End Using
+    End Sub
 End Class

@@ -66,8 +66,8 @@ namespace EZWeb
 
         #region Logfont
         /// <summary>
-        /// Sequential layout passed to Font.ToLogFont and Font.FromLogFont; the face name is a
-        /// fixed 32-character buffer.
+        /// Sequential layout filled by Font.ToLogFont and read back by FontFromLogFont; the face
+        /// name is a fixed 32-character buffer.
         /// </summary>
         [StructLayout(LayoutKind.Sequential, CharSet = CharSet.Auto)]
 
@@ -89,6 +89,20 @@ namespace EZWeb
             public byte lfPitchAndFamily = 0;
             [MarshalAs(UnmanagedType.ByValTStr, SizeConst = 32)]
             public string lfFaceName = null;
+        }
+
+        /// <summary>
+        /// The Font that a tagLOGFONT describes: face, height in pixels, bold from weight 700 up,
+        /// italic, underline and strikeout. Font.FromLogFont takes only Mono's own LOGFONT type.
+        /// </summary>
+        private static Font FontFromLogFont(tagLOGFONT Logfont)
+        {
+            FontStyle style = FontStyle.Regular;
+            if (Logfont.lfWeight >= 700) style |= FontStyle.Bold;
+            if (Logfont.lfItalic != 0) style |= FontStyle.Italic;
+            if (Logfont.lfUnderline != 0) style |= FontStyle.Underline;
+            if (Logfont.lfStrikeOut != 0) style |= FontStyle.Strikeout;
+            return new Font(Logfont.lfFaceName, -Logfont.lfHeight, style, GraphicsUnit.Pixel);
         }
         #endregion
 
@@ -691,7 +705,7 @@ namespace EZWeb
                     Logfont.lfUnderline = (byte)Underlined;
 
                     ft.Dispose();
-                    ft = Font.FromLogFont(Logfont);
+                    ft = FontFromLogFont(Logfont);
 
                     fontFamily1.Dispose();
                     string firstString;
@@ -903,7 +917,7 @@ namespace EZWeb
                     }
 
                     ft.Dispose();
-                    ft = Font.FromLogFont(Logfont);
+                    ft = FontFromLogFont(Logfont);
 
                     fontFamily1.Dispose();
                     string firstString;
@@ -1072,7 +1086,7 @@ namespace EZWeb
 
                     ft.Dispose();
                     fontFamily1.Dispose();
-                    ft = Font.FromLogFont(Logfont);
+                    ft = FontFromLogFont(Logfont);
 
                     string firstString;
                     if (Data.Length != 0)
@@ -1330,7 +1344,7 @@ namespace EZWeb
                 Logfont.lfOrientation = 0;
                 ft.Dispose();
                 fontFamily1.Dispose();
-                ft = Font.FromLogFont(Logfont);
+                ft = FontFromLogFont(Logfont);
                 //*********列印程式開始
 
 

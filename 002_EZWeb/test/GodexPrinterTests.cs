@@ -1,4 +1,5 @@
 using System.IO;
+using System.Text.RegularExpressions;
 using Xunit;
 
 namespace EZWeb.Tests
@@ -16,9 +17,15 @@ namespace EZWeb.Tests
         {
             Assert.True(printer.openport(LabelPrinter.Queue));
             Assert.True(printer.beginjob(50, 10, 4, 0, 3, 0));
-            send();
-            Assert.True(printer.endjob());
-            printer.closeport();
+            try
+            {
+                send();
+            }
+            finally
+            {
+                Assert.True(printer.endjob());
+                printer.closeport();
+            }
         }
 
         const string Header = "^Q50,3\n^S4\n^H10\n";
@@ -60,6 +67,65 @@ namespace EZWeb.Tests
             Assert.StartsWith("BM", stored.Substring(stored.IndexOf('\n') + 1, length));
             string file = new string(System.Array.ConvertAll(File.ReadAllBytes(pcx), b => (char)b));
             Assert.EndsWith("~IP,label1," + file.Length + "\n" + file, printed);
+        }
+
+        /// <summary>Bytes per row and rows of each bitmap sent at (x, y).</summary>
+        static int[][] Bitmaps(string printed, int x, int y)
+        {
+            var sizes = new System.Collections.Generic.List<int[]>();
+            foreach (Match q in Regex.Matches(printed, "Q" + x + "," + y + @",(\d+),(\d+)\n"))
+                sizes.Add(new[] { int.Parse(q.Groups[1].Value), int.Parse(q.Groups[2].Value) });
+            return sizes.ToArray();
+        }
+
+        [Fact]
+        public void EcTextOutSendsTheTextAsABitmap()
+        {
+            Job(() => Assert.True(printer.ecTextOut(10, 20, 36, "DejaVu Sans", "Label")));
+            string printed = LabelPrinter.Printed();
+            int[] size = Assert.Single(Bitmaps(printed, 10, 20));
+            string rows = printed.Substring(printed.IndexOf("Q10,20,") + string.Format("Q10,20,{0},{1}\n", size[0], size[1]).Length);
+            Assert.Equal(size[0] * size[1], rows.Length);
+            Assert.NotEqual(new string('\0', rows.Length), rows);
+        }
+
+        [Fact]
+        public void EcTextOutRAt90SwapsTheBitmapsWidthAndHeight()
+        {
+            Job(() =>
+            {
+                Assert.True(printer.ecTextOutR(0, 0, 36, "DejaVu Sans", "Label", 20, 400, 0));
+                Assert.True(printer.ecTextOutR(0, 0, 36, "DejaVu Sans", "Label", 20, 400, 90));
+            });
+            int[][] sizes = Bitmaps(LabelPrinter.Printed(), 0, 0);
+            Assert.Equal((sizes[0][1] + 7) / 8, sizes[1][0]);
+            Assert.InRange(sizes[1][1], sizes[0][0] * 8 - 7, sizes[0][0] * 8);
+        }
+
+        [Fact]
+        public void EcTextOutFineInItalicIsWider()
+        {
+            Job(() =>
+            {
+                Assert.True(printer.ecTextOutFine(0, 0, 36, "DejaVu Sans", "Label", 60, 400, 0, 0, 0, 0, 1));
+                Assert.True(printer.ecTextOutFine(0, 0, 36, "DejaVu Sans", "Label", 60, 400, 0, 1, 1, 1, 1));
+            });
+            int[][] sizes = Bitmaps(LabelPrinter.Printed(), 0, 0);
+            Assert.True(sizes[1][0] > sizes[0][0]);
+        }
+
+        [Fact]
+        public void EcTextDownloadStoresABmpUnderTheIdOrACountedName()
+        {
+            Job(() =>
+            {
+                Assert.True(printer.ecTextDownload(36, "DejaVu Sans", "Label", 20, 400, 0, "NAME"));
+                Assert.True(printer.ecTextDownload(36, "DejaVu Sans", "Label", 20, 400, 0, ""));
+            });
+            string printed = LabelPrinter.Printed();
+            Match stored = Regex.Match(printed, @"~IB,NAME,(\d+)\nBM");
+            Assert.True(stored.Success);
+            Assert.Matches(@"^~IB,FA\d+,\d+\nBM", printed.Substring(stored.Index + stored.Length - 2 + int.Parse(stored.Groups[1].Value)));
         }
 
         [Fact]

@@ -14,8 +14,10 @@ namespace EZWeb.Tests
         public const string Queue = "LabelPrinter";
         static readonly string Output = Environment.GetEnvironmentVariable("LABEL_PRINTER_OUTPUT") ?? "/tmp/labelprinter/LabelPrinter.prn";
 
+        /// <summary>Cancels the queue's jobs that a failed test left and empties the file.</summary>
         public static void Clear()
         {
+            Run("cancel", "-a " + Queue);
             if (File.Exists(Output)) File.WriteAllBytes(Output, new byte[0]);
         }
 
