@@ -47,7 +47,18 @@ namespace EZWeb
             GP.Clear(Color.White);
             GP.DrawImage(bmpSource, 0, 0, imageWidth, imageHeight);
             GP.Dispose();
-            return bmpResult;
+            return RotatableCopy(bmpResult);
+        }
+        /// <summary>
+        /// A copy of a bitmap that a Graphics was opened on, disposing the drawn one. Callers
+        /// rotate the result, and libgdiplus 6.1 aborts the process (double free) in RotateFlip
+        /// on the drawn bitmap itself, even after its Graphics is disposed.
+        /// </summary>
+        private static Bitmap RotatableCopy(Bitmap drawn)
+        {
+            Bitmap copy = (Bitmap)drawn.Clone();
+            drawn.Dispose();
+            return copy;
         }
         public static Bitmap AnyBitmapTo1Bits(Bitmap bmpSource)
         {
@@ -500,7 +511,7 @@ namespace EZWeb
                     GP.Dispose();
                     bmp.Dispose();
                     if (ditherType != 0) DitherImage(bmpResult, ditherType);
-                    return bmpResult;
+                    return RotatableCopy(bmpResult);
                 }
             }
             return null;

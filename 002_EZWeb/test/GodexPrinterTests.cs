@@ -52,6 +52,41 @@ namespace EZWeb.Tests
         }
 
         [Fact]
+        public void PutimageAt180TurnsABmpAndAnEightBitPcx()
+        {
+            string bmp = LabelPrinter.Bmp(16, 2, 8);
+            byte[] row = { 0, 0, 0, 0, 0, 0, 0, 0, 255, 255, 255, 255, 255, 255, 255, 255 };
+            string pcx = LabelPrinter.Pcx(8, 16, row, 2);
+            Job(() =>
+            {
+                Assert.True(printer.putimage(0, 0, bmp, 180));
+                Assert.True(printer.putimage(0, 0, pcx, 180));
+            });
+            string turned = "Q0,0,2,2\n" + "\0\xFF\0\xFF";
+            Assert.Equal(Header + turned + turned, LabelPrinter.Printed());
+        }
+
+        [Fact]
+        public void DownloadimageAt90StoresTheBmpTurned()
+        {
+            string bmp = LabelPrinter.Bmp(24, 16, 8);
+            Job(() =>
+            {
+                Assert.True(printer.downloadimage(bmp, 0, "LOGO0"));
+                Assert.True(printer.downloadimage(bmp, 90, "LOGO90"));
+            });
+            string printed = LabelPrinter.Printed();
+            MatchCollection stored = Regex.Matches(printed, @"~EB,LOGO(0|90),\d+\n");
+            Assert.Equal(2, stored.Count);
+            foreach (Match m in stored)
+            {
+                var header = new BinaryReader(new MemoryStream(System.Array.ConvertAll(printed.Substring(m.Index + m.Length, 26).ToCharArray(), c => (byte)c)));
+                header.ReadBytes(18);
+                Assert.Equal(m.Groups[1].Value == "0" ? new[] { 24, 16 } : new[] { 16, 24 }, new[] { header.ReadInt32(), header.ReadInt32() });
+            }
+        }
+
+        [Fact]
         public void LoadimageStoresABmpOrAMonochromePcxAsItIs()
         {
             string bmp = LabelPrinter.Bmp(24, 3, 8);
