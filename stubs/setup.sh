@@ -14,7 +14,7 @@ fi
 install -m 755 "$here/cups/labelfile" "$(cups-config --serverbin)/backend/labelfile"
 mkdir -p "$(dirname "$out")"
 chmod 777 "$(dirname "$out")"
-pgrep -x cupsd >/dev/null || cupsd
+lpstat -r 2>/dev/null | grep -q "is running" || cupsd
 for _ in $(seq 50); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.2; done
 lpadmin -p LabelPrinter -E -v "labelfile:$out"
 gcc -shared -fPIC -o "$here/winspool/libwinspool.Drv.so" "$here/winspool/winspool.c" -lcups
