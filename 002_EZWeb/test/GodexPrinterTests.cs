@@ -66,6 +66,20 @@ namespace EZWeb.Tests
             Assert.Equal(Header + turned + turned, LabelPrinter.Printed());
         }
 
+        /// <summary>The file stored by `command` (such as "~EB,LOGO"): as many bytes as it announces.</summary>
+        static string Stored(string printed, string command)
+        {
+            Match stored = Regex.Match(printed, Regex.Escape(command) + @",(\d+)\n");
+            Assert.True(stored.Success, command);
+            return printed.Substring(stored.Index + stored.Length, int.Parse(stored.Groups[1].Value));
+        }
+
+        /// <summary>A BMP's width and height, from its header.</summary>
+        static int[] BmpSize(string bmp)
+        {
+            return new[] { bmp[18] | bmp[19] << 8, bmp[22] | bmp[23] << 8 };
+        }
+
         [Fact]
         public void DownloadimageAt90StoresTheBmpTurned()
         {
@@ -76,14 +90,8 @@ namespace EZWeb.Tests
                 Assert.True(printer.downloadimage(bmp, 90, "LOGO90"));
             });
             string printed = LabelPrinter.Printed();
-            MatchCollection stored = Regex.Matches(printed, @"~EB,LOGO(0|90),\d+\n");
-            Assert.Equal(2, stored.Count);
-            foreach (Match m in stored)
-            {
-                var header = new BinaryReader(new MemoryStream(System.Array.ConvertAll(printed.Substring(m.Index + m.Length, 26).ToCharArray(), c => (byte)c)));
-                header.ReadBytes(18);
-                Assert.Equal(m.Groups[1].Value == "0" ? new[] { 24, 16 } : new[] { 16, 24 }, new[] { header.ReadInt32(), header.ReadInt32() });
-            }
+            Assert.Equal(new[] { 24, 16 }, BmpSize(Stored(printed, "~EB,LOGO0")));
+            Assert.Equal(new[] { 16, 24 }, BmpSize(Stored(printed, "~EB,LOGO90")));
         }
 
         [Fact]
@@ -97,9 +105,7 @@ namespace EZWeb.Tests
                 Assert.True(printer.intloadimage(pcx, "", "BMP"));
             });
             string printed = LabelPrinter.Printed();
-            string stored = printed.Substring(printed.IndexOf("~EB,LOGO,"));
-            int length = int.Parse(stored.Substring(9, stored.IndexOf('\n') - 9));
-            Assert.StartsWith("BM", stored.Substring(stored.IndexOf('\n') + 1, length));
+            Assert.StartsWith("BM", Stored(printed, "~EB,LOGO"));
             string file = new string(System.Array.ConvertAll(File.ReadAllBytes(pcx), b => (char)b));
             Assert.EndsWith("~IP,label1," + file.Length + "\n" + file, printed);
         }
