@@ -193,13 +193,11 @@ namespace EZWeb
 
         public void closeport()
         {
-            // ToInt32 throws OverflowException on a 64-bit process when the handle does not fit in
-            // 32 bits.
-            if (hPrinter.ToInt32() != 0)
+            if (hPrinter != IntPtr.Zero)
             {
-                // The handle is not reset to zero after closing, so later calls still see it as
-                // open.
+                // The handle is reset to zero after closing, so later calls see the port as closed.
                 ClosePrinter(hPrinter);
+                hPrinter = IntPtr.Zero;
             }
 
         }
@@ -234,7 +232,7 @@ namespace EZWeb
                 di.pDocName = "Godex Job " + iJobCount;
 
                 //若指定的印表機有在Windows的印表機列表上
-                if (hPrinter.ToInt32() != 0)
+                if (hPrinter != IntPtr.Zero)
                 {
                     //開始列印
                     if (StartDocPrinter(hPrinter, 1, di))
@@ -312,11 +310,13 @@ namespace EZWeb
         public bool endjob()
         {
 
-            // If EndPagePrinter fails, EndDocPrinter is skipped and the job counter is not raised.
-            if (hPrinter.ToInt32() != 0)
+            // If EndPagePrinter fails, the document is still ended, but the job counter is not
+            // raised.
+            if (hPrinter != IntPtr.Zero)
             {
                 if (!EndPagePrinter(hPrinter))
                 {
+                    EndDocPrinter(hPrinter);
                     return false;
                 }
 
@@ -585,7 +585,7 @@ namespace EZWeb
         {
             bool bsuccess = false;
 
-            if (hPrinter.ToInt32() != 0)
+            if (hPrinter != IntPtr.Zero)
             {
                 if (SendStringToPrinter(Commands))
                     bsuccess = true;
@@ -612,7 +612,7 @@ namespace EZWeb
         /// <returns>true-成功／false-失敗</returns>
         public bool intloadimage(string FileName, string ID_Name, string Image_Type)
         {
-            if (hPrinter.ToInt32() != 0)
+            if (hPrinter != IntPtr.Zero)
             {
 
                 return loadimage(FileName, ID_Name, Image_Type, 0, 0);
@@ -635,7 +635,7 @@ namespace EZWeb
 
         public bool extloadimage(string FileName, string ID_Name, string Image_Type)
         {
-            if (hPrinter.ToInt32() != 0)
+            if (hPrinter != IntPtr.Zero)
             {
 
                 return loadimage(FileName, ID_Name, Image_Type, 1, 0);
@@ -674,7 +674,7 @@ namespace EZWeb
             //設定反色模式的標示
             int Invese = 1;
 
-            if (hPrinter.ToInt32() == 0)
+            if (hPrinter == IntPtr.Zero)
             {
                 return false;
             }
@@ -864,7 +864,7 @@ namespace EZWeb
 
 
             //若欲印表機沒有開啟成功
-            if (hPrinter.ToInt32() == 0)
+            if (hPrinter == IntPtr.Zero)
             {
                 return false;
             }
@@ -1032,7 +1032,7 @@ namespace EZWeb
             int Underlined = 0;
 
             //若欲印表機沒有開成功
-            if (hPrinter.ToInt32() == 0)
+            if (hPrinter == IntPtr.Zero)
             {
                 return false;
             }
@@ -1214,7 +1214,7 @@ namespace EZWeb
                 PictureBox pictureBox1 = new PictureBox();
 
 
-                if (hPrinter.ToInt32() == 0)
+                if (hPrinter == IntPtr.Zero)
                 {
                     return false;
                 }
@@ -1274,7 +1274,7 @@ namespace EZWeb
         /// <returns>true-成功／false-失敗</returns>
         public bool downloadimage(string FileName, int Degree, string ID_Name)
         {
-            if (hPrinter.ToInt32() == 0)
+            if (hPrinter == IntPtr.Zero)
             {
                 return false;
             }
@@ -1308,7 +1308,7 @@ namespace EZWeb
         {
 
 
-            if (hPrinter.ToInt32() == 0)
+            if (hPrinter == IntPtr.Zero)
             {
                 return false;
             }

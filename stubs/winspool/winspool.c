@@ -1,8 +1,9 @@
 /*
  * Stand-in for the Windows print spooler (winspool.drv) on Linux: the seven calls that
  * EZWeb.GodexPrinter imports, handed on to CUPS. Built as libwinspool.Drv.so, which Mono finds
- * beside the calling assembly. A handle is a small integer (1, 2, ...) naming one open printer
- * and the raw document it has started, if any.
+ * beside the calling assembly. A handle is a number naming one open printer and the raw
+ * document it has started, if any. Like a 64-bit Windows handle it needs all 64 bits: handles are
+ * multiples of 2^32, so code that keeps only their low 32 bits sees zero.
  */
 #include <cups/cups.h>
 #include <stdlib.h>
@@ -19,7 +20,7 @@ typedef struct {
 
 static printer *printers;
 static int nprinters;
-static long next_id = 1;
+static long next_id = 1L << 32;
 
 static printer *find(long id)
 {
@@ -44,7 +45,8 @@ int OpenPrinterA(const char *name, long *handle, void *defaults)
         printers = realloc(printers, ++nprinters * sizeof *printers);
         p = &printers[nprinters - 1];
     }
-    p->id = next_id++;
+    p->id = next_id;
+    next_id += 1L << 32;
     p->name = strdup(name);
     p->http = NULL;
     p->job = 0;
