@@ -11,8 +11,10 @@ Public Class Form1Tests
     Public Sub SendCommandPrintsTheHeaderThenEachLine()
         Using form As New Form1()
             form.Show()
-            form.Controls.Find("RichTextBox1", True)(0).Text = "^L" & vbLf & "E"
-            Assert.Equal(Header & "^L" & vbCrLf & "E" & vbCrLf, Click(form, "Button5"))
+            form.Controls.Find("RichTextBox1", True)(0).Text = "^L" & vbLf & "AT,10,10,範例" & vbLf & "E"
+            ' Every byte of the ANSI text reaches the printer; Mono's ANSI is UTF-8.
+            Dim text As String = Encoding.GetEncoding(28591).GetString(Encoding.UTF8.GetBytes("AT,10,10,範例"))
+            Assert.Equal(Header & "^L" & vbCrLf & text & vbCrLf & "E" & vbCrLf, Click(form, "Button5"))
         End Using
     End Sub
 

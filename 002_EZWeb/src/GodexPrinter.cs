@@ -378,7 +378,8 @@ namespace EZWeb
             Int32 dwCount;
             bool bRC = false;
             //設定資料長度
-            dwCount = szString.Length;
+            // in ANSI bytes, as copied below: on a multibyte code page more than the characters.
+            dwCount = Encoding.Default.GetByteCount(szString);
             //取得字串所配置到Unmanagement Memory位置
             pBytes = Marshal.StringToCoTaskMemAnsi(szString);
             //將Memory裏的資料送往印表機
