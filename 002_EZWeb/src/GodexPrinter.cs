@@ -1247,12 +1247,10 @@ namespace EZWeb
                 }
                 pictureBox1.Image = (Image)ImageAccess.AnyBitmapTo1Bits(bmpSource);
 
-                // The send result is ignored, so putimage returns true once the file was loaded
-                // and converted, whether the bitmap reached the printer or not.
-                SendBitmapToPrinter(HoriPos, VertPos, (Bitmap)pictureBox1.Image, 1);
+                bool output = SendBitmapToPrinter(HoriPos, VertPos, (Bitmap)pictureBox1.Image, 1);
                 bmpSource.Dispose();
                 pictureBox1.Dispose();
-                return true;
+                return output;
             }
             catch (Exception)
             {
@@ -1474,6 +1472,7 @@ namespace EZWeb
 
                 string strCommmand;
                 string FileID;
+                bool bSent;
                 FileInfo fileInfo = new FileInfo(FileName);
                 //設定是否有開啟 PXC檔案的標示
                 bool isMonochrome = false;
@@ -1519,10 +1518,7 @@ namespace EZWeb
                         strCommmand = string.Format("~IP,{0},{1}\n", FileID, numBytes);
                     else
                         strCommmand = string.Format("~EP,{0},{1}\n", FileID, numBytes);
-                    // The results of both sends are ignored, so this method returns true once the
-                    // commands are issued, even if a write failed.
-                    SendStringToPrinter(strCommmand);
-                    SendByteArrayStreamToPrinter(br);
+                    bSent = SendStringToPrinter(strCommmand) & SendByteArrayStreamToPrinter(br);
                     fs.Dispose();
 
                 }
@@ -1569,15 +1565,13 @@ namespace EZWeb
                         strCommmand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
                     else
                         strCommmand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
-                    SendStringToPrinter(strCommmand);
-
-                    SendMemoryStreamToPrinter(memorystream);
+                    bSent = SendStringToPrinter(strCommmand) & SendMemoryStreamToPrinter(memorystream);
                     memorystream.Dispose();
 
                     bmp.Dispose();
                     pictureBox1.Dispose();
                 }
-                return true;
+                return bSent;
             }
             catch (Exception)
             {
@@ -1641,13 +1635,12 @@ namespace EZWeb
                     strCommmand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
                 else
                     strCommmand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
-                SendStringToPrinter(strCommmand);
-                SendMemoryStreamToPrinter(memorystream);
+                bool bSent = SendStringToPrinter(strCommmand) & SendMemoryStreamToPrinter(memorystream);
                 g1.Dispose();
                 memorystream.Dispose();
                 bmp.Dispose();
                 pictureBox1.Dispose();
-                return true;
+                return bSent;
             }
             catch (Exception)
             {
