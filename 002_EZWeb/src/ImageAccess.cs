@@ -21,7 +21,7 @@ namespace EZWeb
             FileInfo P_file_info = new FileInfo(FileName);
             if (P_file_info.Exists == false)
             {
-                bmpSource = new Bitmap(0, 0);
+                bmpSource = null;
                 return bmpSource;
             }
             Pen pen = new Pen(Color.Yellow, 2);
@@ -383,12 +383,13 @@ namespace EZWeb
             // The max fields are inclusive, so xMin 0 and xMax 99 give a width of 100.
             int imageHeight = pcxHeader.yMax - pcxHeader.yMin + 1;
             int bytesPerLine = pcxHeader.colorPlanes * pcxHeader.bytesPerLine; // in bytes
+            int fileBytesPerLine = bytesPerLine; // what the file holds of each line, before rounding
             int padding;
             int quotient;
             int byteBoundary = 4;
 
             // Round the line length up to a multiple of 4 so decoded rows line up with the bitmap
-            // stride, e.g. 1 plane of 75 bytes becomes 76.
+            // stride, e.g. 1 plane of 75 bytes becomes 76; the extra bytes are padding, not read.
             quotient=Math.DivRem(bytesPerLine, byteBoundary, out padding);
             if (padding > 0)
                 bytesPerLine = ((bytesPerLine / byteBoundary) + 1) * byteBoundary;
@@ -419,7 +420,7 @@ namespace EZWeb
                     for (int i = 0; i < imageHeight; i++)
                     {
                         int j = 0;
-                        while (j < bytesPerLine)
+                        while (j < fileBytesPerLine)
                         {
                             if (inputIndex >= fileLength) return null;
                             byte value = fileContent[inputIndex++]; // yes, value is incremented after being read
@@ -438,7 +439,7 @@ namespace EZWeb
                                     j++;
                                     // A run never spills into the next line; whatever is left of
                                     // its count is dropped.
-                                    if (j >= bytesPerLine) break;
+                                    if (j >= fileBytesPerLine) break;
                                 }
                             }
                             else // repetition of 1 byte not required (value = single pixel, with data leading section 00 (depth 1) (or for depth 8, value 0 - 191)

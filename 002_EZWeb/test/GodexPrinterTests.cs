@@ -47,8 +47,14 @@ namespace EZWeb.Tests
         public void PutimageSendsTheBitmapRowsUnderAQCommand()
         {
             string bmp = LabelPrinter.Bmp(24, 3, 8);
-            Job(() => Assert.True(printer.putimage(10, 80, bmp, 0)));
-            Assert.Equal(Header + "Q10,80,3,3\n" + "\xFF\0\0\xFF\0\0\xFF\0\0", LabelPrinter.Printed());
+            // Two bytes a line: the PCX decoder must not take the next line's bytes as padding.
+            string pcx = LabelPrinter.Pcx(1, 16, new byte[] { 0x0F, 0xF0 }, 3);
+            Job(() =>
+            {
+                Assert.True(printer.putimage(10, 80, bmp, 0));
+                Assert.True(printer.putimage(0, 0, pcx, 0));
+            });
+            Assert.Equal(Header + "Q10,80,3,3\n" + "\xFF\0\0\xFF\0\0\xFF\0\0" + "Q0,0,2,3\n" + "\xF0\x0F\xF0\x0F\xF0\x0F", LabelPrinter.Printed());
         }
 
         [Fact]
