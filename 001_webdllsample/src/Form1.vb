@@ -2,8 +2,8 @@ Imports System.Drawing.Printing
 
 Public Class Form1
     ''' <summary>
-    ''' Counter for auto-named pictures in Button7. It grows by one per stored picture and is not
-    ''' reset while the form is open.
+    ''' Counter for auto-named pictures in Button7 and Button10. It grows by one per stored picture
+    ''' and is not reset while the form is open.
     ''' </summary>
     Dim a As Integer
     ''' <summary>
@@ -64,8 +64,8 @@ Public Class Form1
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Throws when the command box holds fewer than three lines.
-        Button2.Text = RichTextBox1.Lines.GetValue(2)
+        ' Only a command box of three lines or more has a third line to show.
+        If RichTextBox1.Lines.Length > 2 Then Button2.Text = RichTextBox1.Lines.GetValue(2)
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
@@ -221,9 +221,9 @@ Public Class Form1
                 oPrinter.downloadimage(OpenFileDialog1.FileName, 180, txtPictureID.Text + "180")
                 oPrinter.downloadimage(OpenFileDialog1.FileName, 270, txtPictureID.Text + "270")
             Else
-                ' The name suffix here comes from the form field c, not from the counter used in
-                ' Button7.
-                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + c.ToString(), "BMP")
+                ' Named from Button7's counter, so no stored picture replaces another.
+                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + a.ToString(), "BMP")
+                a = a + 1
             End If
 
             oPrinter.endjob()
