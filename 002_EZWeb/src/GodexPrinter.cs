@@ -717,7 +717,7 @@ namespace EZWeb
                         firstString = "A";
 
 
-                    int iWidth = Convert.ToInt32(TextRenderer.MeasureText(Data, ft).Width);
+                    int iWidth = TextRenderer.MeasureText(Data, ft).Width;
                     int iHeight = TextRenderer.MeasureText(Data, ft).Height;
                     int iOne_chr_Width = TextRenderer.MeasureText(firstString, ft).Width;
                     int iOne_chr_Height = TextRenderer.MeasureText(firstString, ft).Height;
@@ -759,7 +759,7 @@ namespace EZWeb
                     Graphics g1 = Graphics.FromImage(bmpSource2);
                     ImageAccess.GraphicsRotation(g1, 0, iWidth, iHeight);
                     g1.DrawImage(bmpSource1, 0, 0);
-                    Bitmap bmpSource = (Bitmap)ImageAccess.AnyBitmapTo1Bits(bmpSource2);
+                    Bitmap bmpSource = ImageAccess.AnyBitmapTo1Bits(bmpSource2);
 
                     output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
 
@@ -876,7 +876,7 @@ namespace EZWeb
                     FontFamily fontFamily1 = new FontFamily(FontName);
 
                     //建立字型物件，ft 用來對應程式上的和Windows系統裏的字型
-                    Font ft = new Font(fontFamily1, (TextHeight > TextWidth) ? (int)TextWidth : (int)TextHeight);
+                    Font ft = new Font(fontFamily1, (TextHeight > TextWidth) ? TextWidth : TextHeight);
                     //設定Windows的LogFont
                     tagLOGFONT Logfont = new tagLOGFONT();
                     ft.ToLogFont(Logfont);
@@ -927,7 +927,7 @@ namespace EZWeb
                         firstString = "A";
 
 
-                    int iWidth = Convert.ToInt32(TextRenderer.MeasureText(Data, ft).Width);
+                    int iWidth = TextRenderer.MeasureText(Data, ft).Width;
                     int iHeight = TextRenderer.MeasureText(Data, ft).Height;
                     int iOne_chr_Width = TextRenderer.MeasureText(firstString, ft).Width;
                     int iOne_chr_Height = TextRenderer.MeasureText(firstString, ft).Height;
@@ -985,7 +985,7 @@ namespace EZWeb
                     Graphics g1 = Graphics.FromImage(bmpSource2);
                     ImageAccess.GraphicsRotation(g1, Rotation, iWidth, iHeight);
                     g1.DrawImage(bmpSource1, 0, 0);
-                    Bitmap bmpSource = (Bitmap)ImageAccess.AnyBitmapTo1Bits(bmpSource2);
+                    Bitmap bmpSource = ImageAccess.AnyBitmapTo1Bits(bmpSource2);
                     bool Output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
                     martix.Dispose();
                     gp.Dispose();
@@ -1044,7 +1044,7 @@ namespace EZWeb
                     FontFamily fontFamily1 = new FontFamily(FontName);
 
                     //建立字型物件，ft 用來對應程式上的和Windows系統裏的字型
-                    Font ft = new Font(fontFamily1, (Height > Width) ? (int)Width : Height);
+                    Font ft = new Font(fontFamily1, (Height > Width) ? Width : Height);
                     //設定Windows的LogFont
 
                     tagLOGFONT Logfont = new tagLOGFONT();
@@ -1094,7 +1094,7 @@ namespace EZWeb
                     else
                         firstString = "A";
 
-                    int iWidth = Convert.ToInt32(TextRenderer.MeasureText(Data, ft).Width);
+                    int iWidth = TextRenderer.MeasureText(Data, ft).Width;
                     int iHeight = TextRenderer.MeasureText(Data, ft).Height;
                     int iOne_chr_Width = TextRenderer.MeasureText(firstString, ft).Width;
                     int iOne_chr_Height = TextRenderer.MeasureText(firstString, ft).Height;
@@ -1143,7 +1143,7 @@ namespace EZWeb
                     Graphics g1 = Graphics.FromImage(bmpSource2);
                     ImageAccess.GraphicsRotation(g1, Rotation, iWidth, iHeight);
                     g1.DrawImage(bmpSource1, 0, 0);
-                    Bitmap bmpSource = (Bitmap)ImageAccess.AnyBitmapTo1Bits(bmpSource2);
+                    Bitmap bmpSource = ImageAccess.AnyBitmapTo1Bits(bmpSource2);
 
 
                     if (ID_Name == "")
@@ -1244,7 +1244,7 @@ namespace EZWeb
                         bmpSource.RotateFlip(RotateFlipType.Rotate270FlipNone);
                         break;
                 }
-                pictureBox1.Image = (Image)ImageAccess.AnyBitmapTo1Bits(bmpSource);
+                pictureBox1.Image = ImageAccess.AnyBitmapTo1Bits(bmpSource);
 
                 bool output = SendBitmapToPrinter(HoriPos, VertPos, (Bitmap)pictureBox1.Image, 1);
                 bmpSource.Dispose();
@@ -1318,7 +1318,7 @@ namespace EZWeb
                 FontFamily fontFamily1 = new FontFamily(FontName);
 
                 //宣告一個 "Font"類別的實體，用來對應程式上的和Windows系統裏的字型
-                Font ft = new Font(fontFamily1, (TextHeight > Width) ? (int)Width : TextHeight);
+                Font ft = new Font(fontFamily1, (TextHeight > Width) ? Width : TextHeight);
 
 
                 //設定Windows的LogFont
@@ -1352,7 +1352,7 @@ namespace EZWeb
                 else
                     firstString = "A";
 
-                int iWidth = Convert.ToInt32(TextRenderer.MeasureText(Data, ft).Width);
+                int iWidth = TextRenderer.MeasureText(Data, ft).Width;
                 int iHeight = TextRenderer.MeasureText(Data, ft).Height;
                 int iOne_chr_Width = TextRenderer.MeasureText(firstString, ft).Width;
                 int iOne_chr_Height = TextRenderer.MeasureText(firstString, ft).Height;
@@ -1424,7 +1424,7 @@ namespace EZWeb
                 ImageAccess.GraphicsRotation(g1, Rotation, iWidth, iHeight);
                 g1.DrawImage(bmpSource1, 0, 0);
                 //將圖面轉成 1個位元格式
-                Bitmap bmpSource = (Bitmap)ImageAccess.AnyBitmapTo1Bits(bmpSource2);
+                Bitmap bmpSource = ImageAccess.AnyBitmapTo1Bits(bmpSource2);
                 //設定點陣圖傳送到打印機
                 output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
 
@@ -1545,7 +1545,7 @@ namespace EZWeb
                             bmp.RotateFlip(RotateFlipType.Rotate270FlipNone);
                             break;
                     }
-                    pictureBox1.Image = (Image)ImageAccess.AnyBitmapTo1Bits(bmp);
+                    pictureBox1.Image = ImageAccess.AnyBitmapTo1Bits(bmp);
                     //儲存於大量預儲存的記憶體流類別之中(memorystream)
                     pictureBox1.Image.Save(memorystream, ImageFormat.Bmp);
 
@@ -1612,7 +1612,7 @@ namespace EZWeb
                         break;
                 }
                 //将图像转成一个位的格式的图像
-                pictureBox1.Image = (Image)ImageAccess.AnyBitmapTo1Bits(bmp);
+                pictureBox1.Image = ImageAccess.AnyBitmapTo1Bits(bmp);
                 //储存于大量预储存的内存流类别之中(memorystream)
                 pictureBox1.Image.Save(memorystream, ImageFormat.Bmp);
 

@@ -115,11 +115,11 @@ namespace EZWeb
                     // Write out the changed value for this pixel.
                     if (valuesOriginal[wkIndex] < 127) // 50%
                     {
-                        valuesResult[yIndex] = (byte)(valuesResult[yIndex] & inverted[(int)(bit)]);
+                        valuesResult[yIndex] = (byte)(valuesResult[yIndex] & inverted[bit]);
                     }
                     else
                     {
-                        valuesResult[yIndex] = (byte)(valuesResult[yIndex] | powers[(int)(bit)]);
+                        valuesResult[yIndex] = (byte)(valuesResult[yIndex] | powers[bit]);
                     }
                 }
             }
@@ -200,12 +200,12 @@ namespace EZWeb
                             if (topCError[x] > 128)      // if >128 pixel will be white, else pixel will be black
                             {
                                 gray = 255;
-                                error = (float)topCError[x] - 255;   // calculate error
+                                error = topCError[x] - 255;   // calculate error
                             }
                             else
                             {
                                 gray = 0;
-                                error = (float)topCError[x] - 0;   // calculate error
+                                error = topCError[x] - 0;   // calculate error
                             }
                             // The error is shared out as 7/16 to the right, 1/16 below right, 5/16
                             // below and 3/16 below left. Shares that would fall outside the image
