@@ -405,8 +405,6 @@ namespace EZWeb
 
             try
             {
-                //新建一個 byte array
-                Byte[] br = new Byte[stream.Length];
                 //預設為 false 未完成
                 bool bRC = false;
                 //宣告一個 IntPtr 類別
@@ -414,7 +412,7 @@ namespace EZWeb
                 //取得 "stream" 類別的長度
                 Int32 dwCount = Convert.ToInt32(stream.Length);
                 //設定 byte array "br" 的總數量
-                br = stream.ToArray();
+                Byte[] br = stream.ToArray();
                 //分配一個指定大小的記憶體區塊
                 pBytes = Marshal.AllocCoTaskMem(dwCount);
                 //由指定的陣列(array)至位於非受控記憶體的指標(pointer)上複製資料。
@@ -659,7 +657,7 @@ namespace EZWeb
         /// <returns>true-成功／false-失敗</returns>
         public bool ecTextOut(int HoriPos, int VertPos, int TextHeight, string FontName, string Data) 
         {
-            bool output = false; ;
+            bool output = false;
             ///*
             ///*宣告tagLOGFONT類別的物件
             ///*微軟Windows系統中，每一個字型所用來描述Glyph的模板
@@ -737,7 +735,6 @@ namespace EZWeb
 
                     Bitmap bmpSource1 = new Bitmap(iWidth, iHeight, PixelFormat.Format24bppRgb);
                     Graphics g = Graphics.FromImage(bmpSource1);
-                    System.Drawing.Point p = new System.Drawing.Point(0, 0);
                     SolidBrush brush = new SolidBrush(Color.Black);
                     g.Clear(Color.White);
 
@@ -964,7 +961,6 @@ namespace EZWeb
 
                     Bitmap bmpSource1 = new Bitmap(iWidth, iHeight, PixelFormat.Format24bppRgb);
                     Graphics g = Graphics.FromImage(bmpSource1);
-                    System.Drawing.Point p = new System.Drawing.Point(0, 0);
                     SolidBrush brush = new SolidBrush(Color.Black);
                     g.Clear(Color.White);
 
@@ -1124,7 +1120,6 @@ namespace EZWeb
 
                     Bitmap bmpSource1 = new Bitmap(iWidth, iHeight, PixelFormat.Format24bppRgb);
                     Graphics g = Graphics.FromImage(bmpSource1);
-                    System.Drawing.Point p = new System.Drawing.Point(0, 0);
                     SolidBrush brush = new SolidBrush(Color.Black);
                     g.Clear(Color.White);
 
@@ -1221,8 +1216,6 @@ namespace EZWeb
 
 
                 Bitmap bmpSource;
-                //設定資訊到 fileInfo類別裏
-                FileInfo fileInfo = new FileInfo(FileName);
                 if (isPCX)
                 {
                     bmpSource = ImageAccess.OpenPCXFileToBitmap(FileName, 3, false);
@@ -1387,8 +1380,6 @@ namespace EZWeb
                 Bitmap bmpSource1 = new Bitmap(iWidth, iHeight, PixelFormat.Format24bppRgb);
                 //宣告一個 Graphics 類別的實體，使它能夠在設定的的圖面區域呑用來畫圖
                 Graphics g = Graphics.FromImage(bmpSource1);
-                //設定圖面左上角的位置起始點
-                System.Drawing.Point p = new System.Drawing.Point(0, 0);
                 //設定畫筆畫出來的顯示顏色
                 SolidBrush brush = new SolidBrush(Color.Black);
                 //設定圖面的背景顏色

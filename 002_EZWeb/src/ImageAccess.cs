@@ -21,10 +21,8 @@ namespace EZWeb
             FileInfo P_file_info = new FileInfo(FileName);
             if (P_file_info.Exists == false)
             {
-                bmpSource = null;
-                return bmpSource;
+                return null;
             }
-            Pen pen = new Pen(Color.Yellow, 2);
 
             bmp = new Bitmap(FileName);
 
@@ -33,7 +31,6 @@ namespace EZWeb
             if (dither_type != 0) ImageAccess.DitherImage(bmpSource,dither_type);
 
 
-            pen.Dispose();
             bmp.Dispose();
             return bmpSource;
         }
@@ -282,8 +279,7 @@ namespace EZWeb
                 pcxHeader.hResolution = Input.ReadInt16();
                 pcxHeader.vResolution = Input.ReadInt16();
 
-                byte[] palette = new byte[48];
-                palette = Input.ReadBytes(48);
+                byte[] palette = Input.ReadBytes(48);
                 char[] paletteChars = new Char[48];
                 for (int index = 0; index < 48; index++)
                 {
@@ -297,8 +293,7 @@ namespace EZWeb
                 pcxHeader.shResolution = Input.ReadInt16();
                 pcxHeader.svResolution = Input.ReadInt16();
 
-                byte[] filler = new byte[54];
-                filler = Input.ReadBytes(54);
+                byte[] filler = Input.ReadBytes(54);
                 char[] fillerChars = new Char[54];
                 for (int index = 0; index < 54; index++)
                 {
@@ -351,8 +346,7 @@ namespace EZWeb
                 pcxHeader.hResolution = Input.ReadInt16();
                 pcxHeader.vResolution = Input.ReadInt16();
 
-                byte[] palette = new byte[48];
-                palette = Input.ReadBytes(48);
+                byte[] palette = Input.ReadBytes(48);
                 char[] paletteChars = new Char[48];
                 for (int index = 0; index < 48; index++)
                 {
@@ -366,8 +360,7 @@ namespace EZWeb
                 pcxHeader.shResolution = Input.ReadInt16();
                 pcxHeader.svResolution = Input.ReadInt16();
 
-                byte[] filler = new byte[54];
-                filler = Input.ReadBytes(54);
+                byte[] filler = Input.ReadBytes(54);
                 char[] fillerChars = new Char[54];
                 for (int index = 0; index < 54; index++)
                 {
