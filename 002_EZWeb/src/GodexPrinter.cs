@@ -218,7 +218,7 @@ namespace EZWeb
         /// <returns>true-成功/false-失敗</returns>
         public bool beginjob(int LabelLength, int Darkness, int Speed, int Mode, int Gap, int BlackMark)
         {
-            bool bSucess = false;
+            bool bSuccess = false;
             try
             {
                 //新建用來儲存指令集用的 StringBule類別
@@ -277,19 +277,19 @@ namespace EZWeb
 
                             //通知列印列表上是否OK!!
                             if (SendStringToPrinter(sb.ToString()))
-                                bSucess = true;
+                                bSuccess = true;
                         }
                     }
                 }
 
                 //若是列印列表上有任何問題
-                if (!bSucess)
+                if (!bSuccess)
                 {
                     // On any failure the page and document are closed, so a failed start does not
                     // leave an open job.
                     endjob();
                 }
-                return bSucess;
+                return bSuccess;
 
             }
             catch (Exception)
@@ -746,8 +746,8 @@ namespace EZWeb
                     // The matrix maps the path bounds onto the rectangle from (0,0) to
                     // (iWidth,iHeight), so the glyph outline is stretched to fill the whole bitmap
                     // with no margin.
-                    Matrix martix = new Matrix(rectf, destPara);
-                    g.Transform = martix;
+                    Matrix matrix = new Matrix(rectf, destPara);
+                    g.Transform = matrix;
                     g.FillPath(brush, gp);
                     g.Dispose();
                     //**************************
@@ -760,7 +760,7 @@ namespace EZWeb
 
                     output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
 
-                    martix.Dispose();
+                    matrix.Dispose();
                     gp.Dispose();
                     ft.Dispose();
                     brush.Dispose();
@@ -970,9 +970,9 @@ namespace EZWeb
 
                     System.Drawing.RectangleF rectf = gp.GetBounds();
                     PointF[] destPara = { new PointF(0, 0), new PointF(iWidth, 0), new PointF(0, iHeight) };
-                    Matrix martix = new Matrix(rectf, destPara);
+                    Matrix matrix = new Matrix(rectf, destPara);
 
-                    g.Transform = martix;
+                    g.Transform = matrix;
                     g.FillPath(brush, gp);
                     g.Dispose();
                     //**************************
@@ -983,7 +983,7 @@ namespace EZWeb
                     g1.DrawImage(bmpSource1, 0, 0);
                     Bitmap bmpSource = ImageAccess.AnyBitmapTo1Bits(bmpSource2);
                     bool Output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
-                    martix.Dispose();
+                    matrix.Dispose();
                     gp.Dispose();
                     ft.Dispose();
                     brush.Dispose();
@@ -1127,9 +1127,9 @@ namespace EZWeb
                     gp.AddString(Data, ft.FontFamily, (int)(ft.Style), ft.Size, new System.Drawing.Point(0, 0), new StringFormat());
                     System.Drawing.RectangleF rectf = gp.GetBounds();
                     PointF[] destPara = { new PointF(0, 0), new PointF(iWidth, 0), new PointF(0, iHeight) };
-                    Matrix martix = new Matrix(rectf, destPara);
+                    Matrix matrix = new Matrix(rectf, destPara);
 
-                    g.Transform = martix;
+                    g.Transform = matrix;
                     g.FillPath(brush, gp);
                     g.Dispose();
                     //**************************
@@ -1152,7 +1152,7 @@ namespace EZWeb
                     else
                         output = loadimage(bmpSource2, ID_Name, "BMP", 0, 0);
 
-                    martix.Dispose();
+                    matrix.Dispose();
                     gp.Dispose();
                     ft.Dispose();
                     brush.Dispose();
@@ -1401,10 +1401,10 @@ namespace EZWeb
                  * 宣告一個 Matrix類別的實體(matrix)，來對應程式上的圖面輸出點與圖面的空間位置(x,y),因此可以實現座標轉換(scale=縮放,rotation=旋轉,translate=平移等三種方式)
                  */
                 //將矩形轉換為平行四邊行，設定圖面尺寸
-                Matrix martix = new Matrix(rectf, destPara);
+                Matrix matrix = new Matrix(rectf, destPara);
 
                 //將輸出文字的類別(graphical,GraphicsPath)透過座標轉換得到變形
-                g.Transform = martix;
+                g.Transform = matrix;
                 //將字型輸出到指定的座標轉換用 martix裏 
                 g.FillPath(brush, gp);
                 g.Dispose();
@@ -1419,7 +1419,7 @@ namespace EZWeb
                 //設定點陣圖傳送到打印機
                 output = SendBitmapToPrinter(HoriPos, VertPos, bmpSource, Invese);
 
-                martix.Dispose();
+                matrix.Dispose();
                 gp.Dispose();
                 ft.Dispose();
                 brush.Dispose();
@@ -1460,7 +1460,7 @@ namespace EZWeb
                     return false;
                 }
 
-                string strCommmand;
+                string strCommand;
                 string FileID;
                 bool bSent;
                 FileInfo fileInfo = new FileInfo(FileName);
@@ -1505,10 +1505,10 @@ namespace EZWeb
 
                     //storeimage將圖片永久留存化[指定內部主記憶]
                     if (mempos == 0)
-                        strCommmand = string.Format("~IP,{0},{1}\n", FileID, numBytes);
+                        strCommand = string.Format("~IP,{0},{1}\n", FileID, numBytes);
                     else
-                        strCommmand = string.Format("~EP,{0},{1}\n", FileID, numBytes);
-                    bSent = SendStringToPrinter(strCommmand) & SendByteArrayStreamToPrinter(br);
+                        strCommand = string.Format("~EP,{0},{1}\n", FileID, numBytes);
+                    bSent = SendStringToPrinter(strCommand) & SendByteArrayStreamToPrinter(br);
                     fs.Dispose();
 
                 }
@@ -1552,10 +1552,10 @@ namespace EZWeb
 
                     //storeimage將圖片永久留存化[指定<外部>主記憶體]
                     if (mempos == 0)
-                        strCommmand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
+                        strCommand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
                     else
-                        strCommmand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
-                    bSent = SendStringToPrinter(strCommmand) & SendMemoryStreamToPrinter(memorystream);
+                        strCommand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
+                    bSent = SendStringToPrinter(strCommand) & SendMemoryStreamToPrinter(memorystream);
                     memorystream.Dispose();
 
                     bmp.Dispose();
@@ -1607,7 +1607,7 @@ namespace EZWeb
                 //储存于大量预储存的内存流类别之中(memorystream)
                 pictureBox1.Image.Save(memorystream, ImageFormat.Bmp);
 
-                string strCommmand;
+                string strCommand;
                 string FileID;
                 //若id是空字串
                 if (ID_Name == "")
@@ -1622,10 +1622,10 @@ namespace EZWeb
 
                 // storeimage将图片永久留存化[指定<外部>主记忆体]
                 if (mempos == 0)
-                    strCommmand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
+                    strCommand = string.Format("~IB,{0},{1}\n", FileID, memorystream.Length);
                 else
-                    strCommmand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
-                bool bSent = SendStringToPrinter(strCommmand) & SendMemoryStreamToPrinter(memorystream);
+                    strCommand = string.Format("~EB,{0},{1}\n", FileID, memorystream.Length);
+                bool bSent = SendStringToPrinter(strCommand) & SendMemoryStreamToPrinter(memorystream);
                 g1.Dispose();
                 memorystream.Dispose();
                 bmp.Dispose();

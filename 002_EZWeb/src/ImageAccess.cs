@@ -131,8 +131,8 @@ namespace EZWeb
         }
         public static void DitherImage(Bitmap bmpSource, int Dither_Type)
         {
-            // Dither_Type: 1 = 8x8 random color diffusion, 2 = 4x4 random color diffusion, 3 = Floyd-Steinberg
-            float[,] matrix8x8 = {  { 135, 165, 150, 120, 90, 105 },
+            // Dither_Type: 1 = 6x6 random color diffusion, 2 = 4x4 random color diffusion, 3 = Floyd-Steinberg
+            float[,] matrix6x6 = {  { 135, 165, 150, 120, 90, 105 },
                                 { 180, 255, 240, 75, 0, 15 },
                                 { 195, 210, 225, 60, 45, 30 }, 
                                 { 120, 90, 105, 135, 165, 150 }, 
@@ -148,8 +148,8 @@ namespace EZWeb
             PTR_SOURCE = bmpSourceData.Scan0;
             int stride = bmpSourceData.Stride;
             int arrayBytes = stride * bmpSource.Height;
-            byte[] soourceByteArray = new byte[arrayBytes];
-            Marshal.Copy(PTR_SOURCE, soourceByteArray, 0, arrayBytes);
+            byte[] sourceByteArray = new byte[arrayBytes];
+            Marshal.Copy(PTR_SOURCE, sourceByteArray, 0, arrayBytes);
             int source_Index = 0;
            
             // One error slot per column for the current row and one for the row below.
@@ -177,12 +177,12 @@ namespace EZWeb
                 {
                     // In 24-bit data the bytes are blue, green, red, hence 0.114 on the first and
                     // 0.299 on the third. The 0.5 rounds when the value is later cast to byte.
-                    gray = soourceByteArray[source_Index] * 0.114f + soourceByteArray[source_Index + 1] * 0.587f + soourceByteArray[source_Index + 2] * 0.299f + 0.5f;
+                    gray = sourceByteArray[source_Index] * 0.114f + sourceByteArray[source_Index + 1] * 0.587f + sourceByteArray[source_Index + 2] * 0.299f + 0.5f;
                     switch (Dither_Type)
                     {
                         case 1:
                             // This pattern repeats every 6 rows and 6 columns.
-                            if (gray >= matrix8x8[y % 6, x % 6]) gray = 255; else gray = 0;
+                            if (gray >= matrix6x6[y % 6, x % 6]) gray = 255; else gray = 0;
                             break;
                         case 2:
                             // Pixels at or above the cell's threshold go white, e.g. gray 100
@@ -214,13 +214,13 @@ namespace EZWeb
                             break;
                     }
                     // All three channels get the same value, so the result is pure black or white.
-                    soourceByteArray[source_Index++] = (byte)(gray);
-                    soourceByteArray[source_Index++] = (byte)(gray);
-                    soourceByteArray[source_Index++] = (byte)(gray);
+                    sourceByteArray[source_Index++] = (byte)(gray);
+                    sourceByteArray[source_Index++] = (byte)(gray);
+                    sourceByteArray[source_Index++] = (byte)(gray);
                 }
             }
             // Copy the RGB ValuesS back to the bitmap
-            Marshal.Copy(soourceByteArray, 0, PTR_SOURCE, arrayBytes);
+            Marshal.Copy(sourceByteArray, 0, PTR_SOURCE, arrayBytes);
             bmpSource.UnlockBits(bmpSourceData);
         }
 
@@ -315,7 +315,7 @@ namespace EZWeb
         /// </summary>
         /// <param name="FileName">Path and Name of PCX File</param>
         /// <returns>24 bit Bitmap of the image, null if it can't be read</returns>
-        //  <param name="Dither_Type">0 = none, 1 = 8x8 random color diffusion, 2 = 4x4 random color diffusion, 3 = Floyd-Steinberg</param>
+        //  <param name="Dither_Type">0 = none, 1 = 6x6 random color diffusion, 2 = 4x4 random color diffusion, 3 = Floyd-Steinberg</param>
         //  <param name="AutoDither">If true it will convert using Floyd-Steinberg</param>
         /// <remarks>Structure and Code adapted from http://msdn.microsoft.com/library/en-us/dnarch/html/imagehandling.asp?frame=true#imagehandling_topic3</remarks>
         /// --------------------------------------------------------------------------------------------
