@@ -5,12 +5,11 @@ Public Class Form1
     ''' Counter for auto-named pictures in Button7 and Button10. It grows by one per stored picture
     ''' and is not reset while the form is open.
     ''' </summary>
-    Dim a As Integer
+    Dim pictureCount As Integer
     ''' <summary>
-    ''' Counter for font names in Button9. Button3 and Button6 declare local b and c that hide these
-    ''' fields.
+    ''' Counter for font names in Button9.
     ''' </summary>
-    Dim b As Integer
+    Dim fontCount As Integer
     Dim c As Integer
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -76,28 +75,27 @@ Public Class Form1
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
         oPrinter.sendcommand("^W100" & Chr(13) & Chr(10))
         oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
-        Dim b, c, i As Integer
+        Dim underlined, strikeout, italic As Integer
 
         If (Italic1.Checked) Then
-            i = 1
+            italic = 1
         Else
-            i = 0
+            italic = 0
         End If
         If (Strikeout1.Checked) Then
-            c = 1
+            strikeout = 1
         Else
-            c = 0
+            strikeout = 0
         End If
         If (Underlined1.Checked) Then
-            b = 1
+            underlined = 1
         Else
-            b = 0
+            underlined = 0
         End If
         sFontName = New String(Chr(0), 100)
         sFontName = TextBox1.Font.Name
-        ' Style flags go in the order italic, underline, strikeout, hence i, b, c. Rotation1
-        ' accepts typed text, so Integer.Parse throws on anything but a whole number.
-        oPrinter.ecTextOutFine(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), i, b, c, 1)
+        ' Rotation1 accepts typed text, so Integer.Parse throws on anything but a whole number.
+        oPrinter.ecTextOutFine(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), italic, underlined, strikeout, 1)
         oPrinter.sendcommand(Chr(13) & Chr(10) & "E" & Chr(13) & Chr(10))
         oPrinter.endjob()
         oPrinter.closeport()
@@ -129,22 +127,22 @@ Public Class Form1
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
         oPrinter.sendcommand("^W100" & Chr(13) & Chr(10))
         oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
-        Dim b, c, i As Integer
+        Dim underlined, strikeout, italic As Integer
 
         If (Italic1.Checked) Then
-            i = 1
+            italic = 1
         Else
-            i = 0
+            italic = 0
         End If
         If (Strikeout1.Checked) Then
-            c = 1
+            strikeout = 1
         Else
-            c = 0
+            strikeout = 0
         End If
         If (Underlined1.Checked) Then
-            b = 1
+            underlined = 1
         Else
-            b = 0
+            underlined = 0
         End If
         sFontName = New String(Chr(0), 100)
         ' This call always uses Arial, whatever font TextBox1 shows.
@@ -166,9 +164,9 @@ Public Class Form1
             If (txtPictureID.Text <> "") Then
                 oPrinter.extloadimage(OpenFileDialog1.FileName, txtPictureID.Text, "BMP")
             Else
-                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + a.ToString(), "BMP")
+                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + pictureCount.ToString(), "BMP")
             End If
-            a = a + 1
+            pictureCount = pictureCount + 1
             oPrinter.endjob()
             oPrinter.closeport()
         End If
@@ -196,13 +194,13 @@ Public Class Form1
 
         Dim sFontName As String
         ' Incremented before use, so the first stored font is "Font1" and the next "Font2".
-        b = b + 1
+        fontCount = fontCount + 1
         oPrinter.openport(ComboBox1.Text)
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
 
         sFontName = New String(Chr(0), 100)
         sFontName = TextBox1.Font.Name
-        oPrinter.ecTextDownload(Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), "Font" + b.ToString())
+        oPrinter.ecTextDownload(Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), "Font" + fontCount.ToString())
         oPrinter.endjob()
         oPrinter.closeport()
     End Sub
@@ -222,8 +220,8 @@ Public Class Form1
                 oPrinter.downloadimage(OpenFileDialog1.FileName, 270, txtPictureID.Text + "270")
             Else
                 ' Named from Button7's counter, so no stored picture replaces another.
-                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + a.ToString(), "BMP")
-                a = a + 1
+                oPrinter.extloadimage(OpenFileDialog1.FileName, "BMP" + pictureCount.ToString(), "BMP")
+                pictureCount = pictureCount + 1
             End If
 
             oPrinter.endjob()
