@@ -53,10 +53,10 @@ Public Class Form1
             oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
 
             ' Call this function to open electronic JAM 
-            oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
+            oPrinter.sendcommand("^L" & vbCrLf)
             oPrinter.putimage(10, 80, OpenFileDialog1.FileName, 0)
             ' The leading CR LF keeps "E" on a command line of its own.
-            oPrinter.sendcommand(Chr(13) & Chr(10) & "E" & Chr(13) & Chr(10))
+            oPrinter.sendcommand(vbCrLf & "E" & vbCrLf)
             oPrinter.endjob()
             oPrinter.closeport()
         End If
@@ -73,8 +73,8 @@ Public Class Form1
         Dim sFontName As String
         oPrinter.openport(ComboBox1.Text)
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
-        oPrinter.sendcommand("^W100" & Chr(13) & Chr(10))
-        oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
+        oPrinter.sendcommand("^W100" & vbCrLf)
+        oPrinter.sendcommand("^L" & vbCrLf)
         Dim underlined, strikeout, italic As Integer
 
         If (Italic1.Checked) Then
@@ -92,11 +92,10 @@ Public Class Form1
         Else
             underlined = 0
         End If
-        sFontName = New String(Chr(0), 100)
         sFontName = TextBox1.Font.Name
         ' Rotation1 accepts typed text, so Integer.Parse throws on anything but a whole number.
-        oPrinter.ecTextOutFine(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), italic, underlined, strikeout, 1)
-        oPrinter.sendcommand(Chr(13) & Chr(10) & "E" & Chr(13) & Chr(10))
+        oPrinter.ecTextOutFine(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text), italic, underlined, strikeout, 1)
+        oPrinter.sendcommand(vbCrLf & "E" & vbCrLf)
         oPrinter.endjob()
         oPrinter.closeport()
     End Sub
@@ -113,7 +112,7 @@ Public Class Form1
         ' no lines and the job carries no commands.
         For i As Integer = 0 To RichTextBox1.Lines.Length - 1
 
-            oPrinter.sendcommand((RichTextBox1.Lines.GetValue(i) + Chr(13) + Chr(10)))
+            oPrinter.sendcommand((RichTextBox1.Lines.GetValue(i) + vbCrLf))
         Next
         oPrinter.endjob()
         oPrinter.closeport()
@@ -125,8 +124,8 @@ Public Class Form1
         Dim sFontName As String
         oPrinter.openport(ComboBox1.Text)
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
-        oPrinter.sendcommand("^W100" & Chr(13) & Chr(10))
-        oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
+        oPrinter.sendcommand("^W100" & vbCrLf)
+        oPrinter.sendcommand("^L" & vbCrLf)
         Dim underlined, strikeout, italic As Integer
 
         If (Italic1.Checked) Then
@@ -144,11 +143,10 @@ Public Class Form1
         Else
             underlined = 0
         End If
-        sFontName = New String(Chr(0), 100)
         ' This call always uses Arial, whatever font TextBox1 shows.
         sFontName = "Arial"
-        oPrinter.ecTextOutR(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()))
-        oPrinter.sendcommand(Chr(13) & Chr(10) & "E" & Chr(13) & Chr(10))
+        oPrinter.ecTextOutR(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text))
+        oPrinter.sendcommand(vbCrLf & "E" & vbCrLf)
         oPrinter.endjob()
         oPrinter.closeport()
     End Sub
@@ -178,13 +176,12 @@ Public Class Form1
         Dim sFontName As String
         oPrinter.openport(ComboBox1.Text)
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
-        oPrinter.sendcommand("^W100" & Chr(13) & Chr(10))
-        oPrinter.sendcommand("^L" & Chr(13) & Chr(10))
+        oPrinter.sendcommand("^W100" & vbCrLf)
+        oPrinter.sendcommand("^L" & vbCrLf)
 
-        sFontName = New String(Chr(0), 100)
         sFontName = TextBox1.Font.Name
         oPrinter.ecTextOut(Convert.ToInt32(eTextX.Value), Convert.ToInt32(eTextY.Value), Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text)
-        oPrinter.sendcommand(Chr(13) & Chr(10) & "E" & Chr(13) & Chr(10))
+        oPrinter.sendcommand(vbCrLf & "E" & vbCrLf)
         oPrinter.endjob()
         oPrinter.closeport()
     End Sub
@@ -198,9 +195,8 @@ Public Class Form1
         oPrinter.openport(ComboBox1.Text)
         oPrinter.beginjob(Integer.Parse(txtLabelLength.Text), Integer.Parse(cbDarkness.Text), Integer.Parse(cbSpeed.Text), 2, 3, 3)
 
-        sFontName = New String(Chr(0), 100)
         sFontName = TextBox1.Font.Name
-        oPrinter.ecTextDownload(Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text.ToString()), "Font" + fontCount.ToString())
+        oPrinter.ecTextDownload(Convert.ToInt32(eTextHeight.Value), sFontName, TextBox1.Text, Convert.ToInt32(eTextWidth.Value), 400, Integer.Parse(Rotation1.Text), "Font" + fontCount.ToString())
         oPrinter.endjob()
         oPrinter.closeport()
     End Sub
